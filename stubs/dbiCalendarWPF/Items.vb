@@ -1,5 +1,3 @@
-Imports System.Collections.ObjectModel
-
 ' Stand-in for the calendar control: the items that a calendar holds, and their collections. They
 ' keep what the parts set on them; the real control draws them, this stand-in does not.
 

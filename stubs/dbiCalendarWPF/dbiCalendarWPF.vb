@@ -1,5 +1,3 @@
-Imports System.Collections.ObjectModel
-
 ' Stand-in for the calendar control that the six programs are written for. The real control is a
 ' renderer that no registry serves; this one holds the calendar's data and settings, raises the
 ' events that follow from its settings, and draws nothing.

@@ -6,6 +6,16 @@ Partial Public Class MainPage
     Inherits Page
 
     ''' <summary>
+    ''' The view model is found through the grid's DataContext: an x:Name on it would make the
+    ''' generated code name its type from inside this namespace, where that name does not resolve.
+    ''' </summary>
+    Private ReadOnly Property mainPageViewModel As MainPageViewModel
+        Get
+            Return CType(LayoutRoot.DataContext, MainPageViewModel)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Each handler here only forwards the page's event to the MainPageViewModel instance that
     ''' MainPage.xaml declares as the grid's DataContext under the name mainPageViewModel.
     ''' </summary>
