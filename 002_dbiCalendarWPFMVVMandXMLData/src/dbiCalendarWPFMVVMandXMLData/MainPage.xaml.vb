@@ -17,7 +17,7 @@ Partial Public Class MainPage
 
     ''' <summary>
     ''' Each handler here only forwards the page's event to the MainPageViewModel instance that
-    ''' MainPage.xaml declares as the grid's DataContext under the name mainPageViewModel.
+    ''' MainPage.xaml declares as the grid's DataContext, which mainPageViewModel returns.
     ''' </summary>
     Private Sub SetCalendarView(ByVal sender As Object, ByVal e As RoutedEventArgs)
         mainPageViewModel.SetCalendarView(sender, e)
