@@ -21,10 +21,4 @@ Partial Public Class Save2XML
         Me.DialogResult = True
     End Sub
 
-    Private Sub CancelButton_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles CancelButton.Click
-
-        ' Closes without saving.
-        Me.DialogResult = False
-    End Sub
-
 End Class
