@@ -39,13 +39,15 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' The three view buttons share this handler and are told apart by their Tag strings, so the
     ''' Tag values in the XAML must match the Case strings exactly; an unmatched Tag falls through
-    ''' with day view and a today-to-today range.
+    ''' with day view and a today-to-today range. With no date selected, every range would be
+    ''' empty, so the view is left as it is.
     ''' </summary>
     Private Sub buttonView_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles ButtonWeekView.Click, ButtonMonthView.Click, buttonDayView.Click
         Dim clickedButton As Button = CType(sender, Button)
         Dim newViewSetting As enumViewType = enumViewType.DayView
         Dim start As DateTime = Today()
         Dim finish As DateTime = Today()
+        If dbiCalendarWPF1.SelectedDates.Count = 0 Then Exit Sub
         Select Case clickedButton.Tag
             Case "Day"
                 newViewSetting = enumViewType.DayView

@@ -133,18 +133,28 @@ Partial Public Class ApptDetail
     End Sub
 
     ''' <summary>
+    ''' Set while one of the two handlers below moves the other picker, so that the other handler
+    ''' leaves that change alone and the two don't keep setting each other off.
+    ''' </summary>
+    Private adjustingDateTimes As Boolean = False
+
+    ''' <summary>
     ''' Keeps End on Start's day and after Start. First End is moved to Start's date, keeping End's
     ''' time of day. Then, if End's time is not later, End becomes Start plus 30 minutes. Example:
     ''' Start changes to day D at 10:00 while End is the previous day at 09:30. End first becomes D
-    ''' at 09:30, and since 09:30 &lt;= 10:00 it then becomes D at 10:30.
+    ''' at 09:30, and since 09:30 &lt;= 10:00 it then becomes D at 10:30. A Start after 23:30 gives
+    ''' an End on the next day.
     ''' </summary>
     Private Sub UCDateTimeStart_DateTimeValueChanged(sender As System.Object, e As System.EventArgs) Handles UCDateTimeStart.DateTimeValueChanged
+        If adjustingDateTimes Then Exit Sub
+        adjustingDateTimes = True
         If UCDateTimeEnd.DateTimeValue.Date <> UCDateTimeStart.DateTimeValue.Date Then
             UCDateTimeEnd.DateTimeValue = UCDateTimeStart.DateTimeValue.Date.Add(UCDateTimeEnd.DateTimeValue.TimeOfDay)
         End If
         If UCDateTimeEnd.DateTimeValue.TimeOfDay <= UCDateTimeStart.DateTimeValue.TimeOfDay Then
             UCDateTimeEnd.DateTimeValue = UCDateTimeStart.DateTimeValue.AddMinutes(30)
         End If
+        adjustingDateTimes = False
     End Sub
 
     ''' <summary>
@@ -153,12 +163,15 @@ Partial Public Class ApptDetail
     ''' Start at 09:00 gives Start 08:30.
     ''' </summary>
     Private Sub UCDateTimeEnd_DateTimeValueChanged(sender As System.Object, e As System.EventArgs) Handles UCDateTimeEnd.DateTimeValueChanged
+        If adjustingDateTimes Then Exit Sub
+        adjustingDateTimes = True
         If UCDateTimeEnd.DateTimeValue.Date <> UCDateTimeStart.DateTimeValue.Date Then
             UCDateTimeStart.DateTimeValue = UCDateTimeEnd.DateTimeValue.Date.Add(UCDateTimeStart.DateTimeValue.TimeOfDay)
         End If
         If UCDateTimeStart.DateTimeValue.TimeOfDay >= UCDateTimeEnd.DateTimeValue.TimeOfDay Then
             UCDateTimeStart.DateTimeValue = UCDateTimeEnd.DateTimeValue.AddMinutes(-30)
         End If
+        adjustingDateTimes = False
     End Sub
 
     ''' <summary>

@@ -294,7 +294,9 @@ Partial Public Class MainWindow
                         Dim updateLocation As dbiLocationItem = getLocation(originalContact.City, dbiCalendarWPF1.Locations)
                         e.Appointment.Locations.Remove(updateLocation)
                         Dim newContact As dbiContactItem = compareContacts(e.OriginalAppointment.Contacts, e.Appointment.Contacts, False)
-                        e.Appointment.Locations.Add(getLocation(newContact.City, dbiCalendarWPF1.Locations))
+                        ' No contact joins when the appointment was dragged onto a doctor already on
+                        ' it, whose hospital it already has.
+                        If Not newContact Is Nothing Then e.Appointment.Locations.Add(getLocation(newContact.City, dbiCalendarWPF1.Locations))
                     End If
                 Case enumAppointmentType.astLocation
 
@@ -305,7 +307,7 @@ Partial Public Class MainWindow
                         Dim updateContact As dbiContactItem = getDoctor(originalLocation.City)
                         e.Appointment.Contacts.Remove(updateContact)
                         Dim newLocation As dbiLocationItem = compareLocations(e.OriginalAppointment.Locations, e.Appointment.Locations, False)
-                        e.Appointment.Contacts.Add(getDoctor(newLocation.City))
+                        If Not newLocation Is Nothing Then e.Appointment.Contacts.Add(getDoctor(newLocation.City))
                     End If
 
             End Select
@@ -631,7 +633,7 @@ Partial Public Class MainWindow
         ' all appointments are today or later, today is used. With appointments three days ago and
         ' tomorrow, the view opens three days ago.
         For Each appointment In dbiCalendarWPF1.Appointments
-            If appointment.Start.Date < firstAppointmentDate Then firstAppointmentDate = appointment.Start
+            If appointment.Start.Date < firstAppointmentDate Then firstAppointmentDate = appointment.Start.Date
         Next
 
         dbiCalendarWPF1.ViewType = enumViewType.vwTypeDay

@@ -93,17 +93,26 @@ Partial Public Class VideoConferenceDetail
 
     End Sub
     ''' <summary>
+    ''' Set while one of the two handlers below moves the other picker, so that the other handler
+    ''' leaves that change alone and the two don't keep setting each other off.
+    ''' </summary>
+    Private adjustingDateTimes As Boolean = False
+
+    ''' <summary>
     ''' Keeps End on Start's day and after Start. For example, moving Start to 14:00 while End is
     ''' 13:30 on the same day gives End 14:30. Moving Start to another day first carries End's time
-    ''' of day over to that day.
+    ''' of day over to that day. A Start after 23:30 gives an End on the next day.
     ''' </summary>
     Private Sub UCDateTimeStart_DateTimeValueChanged(sender As Object, e As EventArgs) Handles UCDateTimeStart.DateTimeValueChanged
+        If adjustingDateTimes Then Exit Sub
+        adjustingDateTimes = True
         If UCDateTimeEnd.DateTimeValue.Date <> UCDateTimeStart.DateTimeValue.Date Then
             UCDateTimeEnd.DateTimeValue = UCDateTimeStart.DateTimeValue.Date.Add(UCDateTimeEnd.DateTimeValue.TimeOfDay)
         End If
         If UCDateTimeEnd.DateTimeValue.TimeOfDay <= UCDateTimeStart.DateTimeValue.TimeOfDay Then
             UCDateTimeEnd.DateTimeValue = UCDateTimeStart.DateTimeValue.AddMinutes(30)
         End If
+        adjustingDateTimes = False
     End Sub
 
     ''' <summary>
@@ -111,12 +120,15 @@ Partial Public Class VideoConferenceDetail
     ''' minutes earlier. For example, End 09:00 with Start 09:15 gives Start 08:30.
     ''' </summary>
     Private Sub UCDateTimeEnd_DateTimeValueChanged(sender As Object, e As EventArgs) Handles UCDateTimeEnd.DateTimeValueChanged
+        If adjustingDateTimes Then Exit Sub
+        adjustingDateTimes = True
         If UCDateTimeEnd.DateTimeValue.Date <> UCDateTimeStart.DateTimeValue.Date Then
             UCDateTimeStart.DateTimeValue = UCDateTimeEnd.DateTimeValue.Date.Add(UCDateTimeStart.DateTimeValue.TimeOfDay)
         End If
         If UCDateTimeStart.DateTimeValue.TimeOfDay >= UCDateTimeEnd.DateTimeValue.TimeOfDay Then
             UCDateTimeStart.DateTimeValue = UCDateTimeEnd.DateTimeValue.AddMinutes(-30)
         End If
+        adjustingDateTimes = False
     End Sub
 
     ''' <summary>

@@ -110,10 +110,10 @@ Partial Public Class MainWindow
         If e.Appointment.ReadOnly Then
             Dim diffAppointment As New TimeSpan
             diffAppointment = e.Appointment.End - e.Appointment.Start
-            ' Minutes is only the minutes part of the span, so a resize that changes the 8-minute
+            ' TotalMinutes is the whole length of the span, so a resize that changes the 8-minute
             ' length is refused. A plain drag to another slot keeps the length and goes on to the
             ' conflict check.
-            If diffAppointment.Minutes <> 8 Then
+            If diffAppointment.TotalMinutes <> 8 Then
                 e.AllowChange = False
                 Exit Sub
             End If
@@ -135,8 +135,8 @@ Partial Public Class MainWindow
                     myConfirmationWindow.WindowStartupLocation = WindowStartupLocation.CenterScreen
                     myConfirmationWindow.Topmost = True
                     myConfirmationWindow.ShowDialog()
+                    Me._ChallengeOpen = False
                 End If
-                Me._ChallengeOpen = False
             End If
 
         End If
@@ -226,6 +226,7 @@ Partial Public Class MainWindow
         reader = New StreamReader(resourceInfo.Stream)
 
         appointments = reader.ReadToEnd()
+        reader.Close()
         ' Splitting on each character of the newline pair leaves an empty entry after every line
         ' of a CR/LF file. This is why empty entries are skipped and headers and blank markers
         ' advance i by 2.

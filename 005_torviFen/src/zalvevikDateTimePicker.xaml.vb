@@ -121,11 +121,12 @@ Public Class zalvevikDateTimePicker
 
     Private Sub setInternalControls()
 
-        ' Refreshes the inner controls only when the bound value differs from the held parts at
-        ' minute precision. When setDateTimeValue has just written the value, both parts already
-        ' match, so nothing is rebuilt and no second event is raised.
-        If _SelectedDate <> DateTimeValue.Date Or _
-            _SelectedTime <> DateTimeValue.TimeOfDay.Hours * 60 + DateTimeValue.TimeOfDay.Minutes Then
+        ' Refreshes the inner controls only when the bound value differs, at minute precision, from
+        ' the moment the held parts give (the date plus the minute offset). When setDateTimeValue
+        ' has just written the value, the two already match, even for an entry past one day, so
+        ' nothing is rebuilt and no second event is raised.
+        If _SelectedDate.Date.AddMinutes(_SelectedTime) <> _
+            DateTimeValue.Date.AddMinutes(DateTimeValue.TimeOfDay.Hours * 60 + DateTimeValue.TimeOfDay.Minutes) Then
             Me._SelectedDate = DateTimeValue.Date
             Me._SelectedTime = DateTimeValue.TimeOfDay.Hours * 60 + DateTimeValue.TimeOfDay.Minutes
 

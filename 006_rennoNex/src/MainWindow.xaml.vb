@@ -111,15 +111,17 @@ Partial Public Class MainWindow
             e.AllowChange = False
         End If
         ' When the menu picks a contact other than the appointment's first one, that first entry
-        ' is removed; the next two lines do the same for locations and tasks.
-        If Not e.Contact Is Nothing And Not e.Appointment.Contacts(0) Is e.Contact Then e.Appointment.Contacts.RemoveAt(0)
-        If Not e.Location Is Nothing And Not e.Appointment.Locations(0) Is e.Location Then e.Appointment.Locations.RemoveAt(0)
-        If Not e.Task Is Nothing And Not e.Appointment.Tasks(0) Is e.Task Then e.Appointment.Tasks.RemoveAt(0)
+        ' is removed; the next two lines do the same for locations and tasks. An appointment with
+        ' none of that kind has nothing to remove.
+        If Not e.Contact Is Nothing AndAlso e.Appointment.Contacts.Count > 0 AndAlso Not e.Appointment.Contacts(0) Is e.Contact Then e.Appointment.Contacts.RemoveAt(0)
+        If Not e.Location Is Nothing AndAlso e.Appointment.Locations.Count > 0 AndAlso Not e.Appointment.Locations(0) Is e.Location Then e.Appointment.Locations.RemoveAt(0)
+        If Not e.Task Is Nothing AndAlso e.Appointment.Tasks.Count > 0 AndAlso Not e.Appointment.Tasks(0) Is e.Task Then e.Appointment.Tasks.RemoveAt(0)
     End Sub
     Private Sub dbiCalendarWPF1_AfterContextMenuAppointmentChange(ByVal sender As Object, ByVal e As AfterContextMenuAppointmentChangeEventArgs) Handles dbiCalendarWPF1.AfterContextMenuAppointmentChange
         ' The Location text is rebuilt from the first location after every menu change, in the
-        ' format LoadAppointments uses, so the displayed text follows the new location.
-        e.Appointment.Location = e.Appointment.Locations(0).Address2 & " - " & e.Appointment.Locations(0).Address
+        ' format LoadAppointments uses, so the displayed text follows the new location. An
+        ' appointment without a location keeps its text.
+        If e.Appointment.Locations.Count > 0 Then e.Appointment.Location = e.Appointment.Locations(0).Address2 & " - " & e.Appointment.Locations(0).Address
     End Sub
     Private Sub dbiCalendarWPF1_ViewTypeChanged(ByVal sender As System.Object, ByVal e As Dbi.WPFControl.dbiCalendar.ViewTypeChangedEventArgs) Handles dbiCalendarWPF1.ViewTypeChanged
         Select Case e.ViewType

@@ -57,7 +57,8 @@ Public Class appointmentDetail
         hold4Detail.Image3 = appointment4Detail.Image3
 
         'Select Location
-        Dim lIdx As Integer = allLocations.IndexOf(appointment4Detail.Locations(0))
+        Dim lIdx As Integer = -1
+        If appointment4Detail.Locations.Count > 0 Then lIdx = allLocations.IndexOf(appointment4Detail.Locations(0))
         ' Indexes 0 to 3 check the matching button; any other index, including -1, leaves all four
         ' unchecked. Checking a button raises RadioButton100_Checked, which replaces Locations
         ' with the same item and rebuilds Location as Address2 - Address.
@@ -73,7 +74,8 @@ Public Class appointmentDetail
         End Select
 
         'Select Task
-        lIdx = allTasks.IndexOf(appointment4Detail.Tasks(0))
+        lIdx = -1
+        If appointment4Detail.Tasks.Count > 0 Then lIdx = allTasks.IndexOf(appointment4Detail.Tasks(0))
         ' Same mapping as for locations; checking a button raises RadioButtonTask1_Checked.
         Select Case lIdx
             Case 0
@@ -89,8 +91,8 @@ Public Class appointmentDetail
         'Select Contact
         Me.ContactsList.ItemsSource = allContacts
         ' ItemsSource is set first so the index refers to allContacts rows. Setting SelectedIndex
-        ' raises ContactsList_SelectionChanged.
-        Me.ContactsList.SelectedIndex = allContacts.IndexOf(appointment4Detail.Contacts(0))
+        ' raises ContactsList_SelectionChanged. An appointment with no contact selects no row.
+        If appointment4Detail.Contacts.Count > 0 Then Me.ContactsList.SelectedIndex = allContacts.IndexOf(appointment4Detail.Contacts(0))
 
         'ChkBox Images
         Me.chkBoxImage1.IsChecked = (appointment4Detail.Image1 <> -1)
@@ -98,20 +100,31 @@ Public Class appointmentDetail
         Me.chkBoxImage3.IsChecked = (appointment4Detail.Image3 <> -1)
     End Sub
 
+    ''' <summary>
+    ''' Set while one of the two handlers below moves the other picker, so that the other handler
+    ''' leaves that change alone and the two don't keep setting each other off.
+    ''' </summary>
+    Private adjustingDateTimes As Boolean = False
+
     Private Sub UCDateTimeStart_DateTimeValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UCDateTimeStart.DateTimeValueChanged
+        If adjustingDateTimes Then Exit Sub
+        adjustingDateTimes = True
         ' Moves End onto Start's date and keeps End's time of day. For example, Start on day 2 at
         ' 10:00 with End on day 1 at 11:00 gives End on day 2 at 11:00.
         If Me.UCDateTimeEnd.DateTimeValue.Date <> Me.UCDateTimeStart.DateTimeValue.Date Then
             Me.UCDateTimeEnd.DateTimeValue = Me.UCDateTimeStart.DateTimeValue.Date.Add(Me.UCDateTimeEnd.DateTimeValue.TimeOfDay)
         End If
         ' If End is not after Start, End becomes Start plus 30 minutes. For example, Start 14:00
-        ' and End 13:00 gives End 14:30.
+        ' and End 13:00 gives End 14:30; a Start after 23:30 gives an End on the next day.
         If Me.UCDateTimeEnd.DateTimeValue.TimeOfDay <= Me.UCDateTimeStart.DateTimeValue.TimeOfDay Then
             Me.UCDateTimeEnd.DateTimeValue = Me.UCDateTimeStart.DateTimeValue.AddMinutes(30)
         End If
+        adjustingDateTimes = False
     End Sub
 
     Private Sub UCDateTimeEnd_DateTimeValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UCDateTimeEnd.DateTimeValueChanged
+        If adjustingDateTimes Then Exit Sub
+        adjustingDateTimes = True
         ' Mirror of the Start handler: Start is moved onto End's date and keeps its own time of
         ' day.
         If Me.UCDateTimeEnd.DateTimeValue.Date <> Me.UCDateTimeStart.DateTimeValue.Date Then
@@ -122,6 +135,7 @@ Public Class appointmentDetail
         If Me.UCDateTimeStart.DateTimeValue.TimeOfDay >= Me.UCDateTimeEnd.DateTimeValue.TimeOfDay Then
             Me.UCDateTimeStart.DateTimeValue = Me.UCDateTimeEnd.DateTimeValue.AddMinutes(-30)
         End If
+        adjustingDateTimes = False
     End Sub
 
     ''' <summary>
@@ -203,6 +217,7 @@ Public Class appointmentDetail
         ' without a location ends up blank.
         appointment4Detail.Start = hold4Detail.Start
         appointment4Detail.End = hold4Detail.End
+        appointment4Detail.Text = hold4Detail.Text
         appointment4Detail.Locations.Clear()
         appointment4Detail.Location = ""
         If hold4Detail.Locations.Count > 0 Then

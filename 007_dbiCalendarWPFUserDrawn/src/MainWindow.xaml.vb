@@ -321,7 +321,7 @@ Partial Public Class MainWindow
 				UDStack.Orientation = Orientation.Horizontal
 				' Position the StackPanel:
 				Canvas.SetLeft(UDStack, e.Rect.Left)
-				Canvas.SetTop(UDStack, e.Rect.Top + e.Rect.Height - 16.0)
+				Canvas.SetTop(UDStack, e.Rect.Top + e.Rect.Height - 18.0)
 			Else
 				' Set the height, width, background, and positioning
 				' properties of the StackPanel:

@@ -55,11 +55,11 @@ Public Class MainPageViewModel
         End Set
     End Property
     ''' <summary>
-    ''' The descriptor lives in an instance property that the constructor registers, not in a shared
-    ''' field, so every getter and setter of this kind works only after Sub New has assigned its
-    ''' descriptor.
+    ''' The descriptor lives in a shared property that the first Sub New registers, since a name can
+    ''' be registered only once for this type, so every getter and setter of this kind works only
+    ''' after that first Sub New has assigned its descriptor.
     ''' </summary>
-    Public Property vmSelectedViewProperty As DependencyProperty
+    Public Shared Property vmSelectedViewProperty As DependencyProperty
 
     Public Property vmViewSetting As String
         Get
@@ -72,7 +72,7 @@ Public Class MainPageViewModel
             Me.SetValue(vmViewSettingProperty, viewSetting)
         End Set
     End Property
-    Public Property vmViewSettingProperty As DependencyProperty
+    Public Shared Property vmViewSettingProperty As DependencyProperty
 
     Public Property vmCalendarStart() As DateTime
         Get
@@ -85,7 +85,7 @@ Public Class MainPageViewModel
 
         End Set
     End Property
-    Public Property vmCalendarStartProperty As DependencyProperty
+    Public Shared Property vmCalendarStartProperty As DependencyProperty
 
     Public Property vmCalendarEnd() As DateTime
         Get
@@ -98,7 +98,7 @@ Public Class MainPageViewModel
 
         End Set
     End Property
-    Public Property vmCalendarEndProperty As DependencyProperty
+    Public Shared Property vmCalendarEndProperty As DependencyProperty
 
     Public Property vmCalendarDate() As DateTime
         Get
@@ -110,7 +110,7 @@ Public Class MainPageViewModel
             Me.SetValue(vmCalendarDateProperty, calendarDate)
         End Set
     End Property
-    Public Property vmCalendarDateProperty As DependencyProperty
+    Public Shared Property vmCalendarDateProperty As DependencyProperty
 
     Public Property vmAppointments() As Dbi.WPFControl.dbiCalendar.dbiAppointmentItemCollection
         Get
@@ -122,7 +122,7 @@ Public Class MainPageViewModel
             SetValue(vmAppointmentsProperty, value)
         End Set
     End Property
-    Public Property vmAppointmentsProperty As DependencyProperty
+    Public Shared Property vmAppointmentsProperty As DependencyProperty
 
     Public Property vmContacts() As Dbi.WPFControl.dbiCalendar.dbiContactItemCollection
         Get
@@ -137,7 +137,7 @@ Public Class MainPageViewModel
     ''' DependencyProperty that the constructor registers; the same holds for the other descriptors
     ''' below that lack a type.
     ''' </summary>
-    Public Property vmContactsProperty
+    Public Shared Property vmContactsProperty
 
     Public Property vmLocations() As Dbi.WPFControl.dbiCalendar.dbiLocationItemCollection
         Get
@@ -147,7 +147,7 @@ Public Class MainPageViewModel
             SetValue(vmLocationsProperty, value)
         End Set
     End Property
-    Public Property vmLocationsProperty
+    Public Shared Property vmLocationsProperty
 
     Public Property vmCustomAreas() As Dbi.WPFControl.dbiCalendar.dbiCustomAreaCollection
         Get
@@ -157,7 +157,7 @@ Public Class MainPageViewModel
             SetValue(vmCustomAreasProperty, value)
         End Set
     End Property
-    Public Property vmCustomAreasProperty
+    Public Shared Property vmCustomAreasProperty
 
     Public Property vmTasks() As Dbi.WPFControl.dbiCalendar.dbiTaskItemCollection
         Get
@@ -167,7 +167,7 @@ Public Class MainPageViewModel
             SetValue(vmTasksProperty, value)
         End Set
     End Property
-    Public Property vmTasksProperty
+    Public Shared Property vmTasksProperty
 
     ''' <summary>
     ''' updateCalendarView sets 1, 5 or 7 columns for the Day, Work Week and Week settings and
@@ -181,7 +181,7 @@ Public Class MainPageViewModel
             SetValue(vmDayViewColumnsProperty, value)
         End Set
     End Property
-    Public Property vmDayViewColumnsProperty
+    Public Shared Property vmDayViewColumnsProperty
 
 
     ''' <summary>
@@ -195,7 +195,7 @@ Public Class MainPageViewModel
             SetValue(vmAllDayLabelVisibilityProperty, value)
         End Set
     End Property
-    Public Property vmAllDayLabelVisibilityProperty
+    Public Shared Property vmAllDayLabelVisibilityProperty
 
     Public Property vmSaved2Database() As Boolean
         Get
@@ -207,7 +207,7 @@ Public Class MainPageViewModel
             SetValue(vmSaved2DatabaseProperty, value)
         End Set
     End Property
-    Public Property vmSaved2DatabaseProperty
+    Public Shared Property vmSaved2DatabaseProperty
 
 
 #End Region
@@ -227,26 +227,25 @@ Public Class MainPageViewModel
     ''' by reference with each stored descriptor and raises PropertyChanged using the matching CLR
     ''' name. A property that is registered with this callback but has no line here raises nothing.
     ''' </summary>
-    Private Sub dbiCalendarPropertyChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
-        ' d is the instance whose value changed, so the comparisons use that instance's own
-        ' descriptors.
+    Private Shared Sub dbiCalendarPropertyChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
+        ' d is the instance whose value changed, so PropertyChanged is raised on that instance.
         Dim calendarView As MainPageViewModel = d
-        If e.Property Is calendarView.vmAppointmentsProperty Then calendarView.NotifyPropertyChanged("vmAppointments")
-        If e.Property Is calendarView.vmContactsProperty Then calendarView.NotifyPropertyChanged("vmContacts")
-        If e.Property Is calendarView.vmLocationsProperty Then calendarView.NotifyPropertyChanged("vmLocations")
-        If e.Property Is calendarView.vmCustomAreasProperty Then calendarView.NotifyPropertyChanged("vmCustomAreas")
-        If e.Property Is calendarView.vmTasksProperty Then calendarView.NotifyPropertyChanged("vmTasks")
+        If e.Property Is vmAppointmentsProperty Then calendarView.NotifyPropertyChanged("vmAppointments")
+        If e.Property Is vmContactsProperty Then calendarView.NotifyPropertyChanged("vmContacts")
+        If e.Property Is vmLocationsProperty Then calendarView.NotifyPropertyChanged("vmLocations")
+        If e.Property Is vmCustomAreasProperty Then calendarView.NotifyPropertyChanged("vmCustomAreas")
+        If e.Property Is vmTasksProperty Then calendarView.NotifyPropertyChanged("vmTasks")
 
 
-        If e.Property Is calendarView.vmSelectedViewProperty Then calendarView.NotifyPropertyChanged("vmSelectedView")
-        If e.Property Is calendarView.vmDayViewColumnsProperty Then calendarView.NotifyPropertyChanged("vmDayViewColumns")
-        If e.Property Is calendarView.vmCalendarStartProperty Then calendarView.NotifyPropertyChanged("vmCalendarStart")
-        If e.Property Is calendarView.vmCalendarEndProperty Then calendarView.NotifyPropertyChanged("vmCalendarEnd")
-        If e.Property Is calendarView.vmCalendarDateProperty Then calendarView.NotifyPropertyChanged("vmCalendarDate")
-        If e.Property Is calendarView.vmViewSettingProperty Then calendarView.NotifyPropertyChanged("vmViewSetting")
+        If e.Property Is vmSelectedViewProperty Then calendarView.NotifyPropertyChanged("vmSelectedView")
+        If e.Property Is vmDayViewColumnsProperty Then calendarView.NotifyPropertyChanged("vmDayViewColumns")
+        If e.Property Is vmCalendarStartProperty Then calendarView.NotifyPropertyChanged("vmCalendarStart")
+        If e.Property Is vmCalendarEndProperty Then calendarView.NotifyPropertyChanged("vmCalendarEnd")
+        If e.Property Is vmCalendarDateProperty Then calendarView.NotifyPropertyChanged("vmCalendarDate")
+        If e.Property Is vmViewSettingProperty Then calendarView.NotifyPropertyChanged("vmViewSetting")
 
-        If e.Property Is calendarView.vmAllDayLabelVisibilityProperty Then calendarView.NotifyPropertyChanged("vmAllDayLabelVisibility")
-        If e.Property Is calendarView.vmSaved2DatabaseProperty Then calendarView.NotifyPropertyChanged("vmSaved2Database")
+        If e.Property Is vmAllDayLabelVisibilityProperty Then calendarView.NotifyPropertyChanged("vmAllDayLabelVisibility")
+        If e.Property Is vmSaved2DatabaseProperty Then calendarView.NotifyPropertyChanged("vmSaved2Database")
       
     End Sub
 
@@ -263,33 +262,36 @@ Public Class MainPageViewModel
         '
         'Register custom properties with the DependencyPropertyManager
         '
-        Me.vmSelectedViewProperty = DependencyProperty.Register("vmSelectedView", GetType(Dbi.WPFControl.dbiCalendar.enumViewType), GetType(MainPageViewModel), New PropertyMetadata(CType(Nothing, Dbi.WPFControl.dbiCalendar.enumViewType), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' Defaults the view setting to "Month View", which matches the month-long start and end
-        ' defaults registered next.
-        Me.vmViewSettingProperty = DependencyProperty.Register("vmViewSetting", GetType(String), GetType(MainPageViewModel), New PropertyMetadata("Month View", New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' Defaults the start to the first day of the current month.
-        Me.vmCalendarStartProperty = DependencyProperty.Register("vmCalendarStart", GetType(DateTime), GetType(MainPageViewModel), New PropertyMetadata(New DateTime(Today.Year, Today.Month, 1), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' Reads vmCalendarStart, so it must follow the line above. Example: for a start on the 1st
-        ' of a month with 30 days, AddMonths(1) gives the 1st of the next month, AddDays(-1) gives
-        ' the 30th, and the end becomes the 30th of the start's month.
-        Me.vmCalendarEndProperty = DependencyProperty.Register("vmCalendarEnd", GetType(DateTime), GetType(MainPageViewModel), New PropertyMetadata(New DateTime(vmCalendarStart.Year, vmCalendarStart.Month, vmCalendarStart.AddMonths(1).AddDays(-1).Date.Day), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' Builds today's date at midnight from its tick count; Today already has a local Kind, so
-        ' ToLocalTime leaves it unchanged.
-        Me.vmCalendarDateProperty = DependencyProperty.Register("vmCalendarDate", GetType(DateTime), GetType(MainPageViewModel), New PropertyMetadata(New DateTime(Today.ToLocalTime.Ticks), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' Each collection default is one instance, created once per registration; the Load methods
-        ' fill these instances with Clear and Add rather than replacing them.
-        Me.vmAppointmentsProperty = DependencyProperty.Register("vmAppointments", GetType(Dbi.WPFControl.dbiCalendar.dbiAppointmentItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiAppointmentItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        Me.vmContactsProperty = DependencyProperty.Register("vmContacts", GetType(Dbi.WPFControl.dbiCalendar.dbiContactItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiContactItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        Me.vmLocationsProperty = DependencyProperty.Register("vmLocations", GetType(Dbi.WPFControl.dbiCalendar.dbiLocationItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiLocationItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        Me.vmCustomAreasProperty = DependencyProperty.Register("vmCustomAreas", GetType(Dbi.WPFControl.dbiCalendar.dbiCustomAreaCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiCustomAreaCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        Me.vmTasksProperty = DependencyProperty.Register("vmTasks", GetType(Dbi.WPFControl.dbiCalendar.dbiTaskItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiTaskItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' One day column fits the month view that the view setting selects by default.
-        Me.vmDayViewColumnsProperty = DependencyProperty.Register("vmDayViewColumns", GetType(Integer), GetType(MainPageViewModel), New PropertyMetadata(1, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' Collapsed by default, matching what updateCalendarView sets for Month View.
-        Me.vmAllDayLabelVisibilityProperty = DependencyProperty.Register("vmAllDayLabelVisibility", GetType(Visibility), GetType(MainPageViewModel), New PropertyMetadata(Visibility.Collapsed, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
-        ' My.Settings("Save2DB") returns an Object; the settings file defines it as a Boolean
-        ' whose default is True.
-        Me.vmSaved2DatabaseProperty = DependencyProperty.Register("vmSaved2Database", GetType(Boolean), GetType(MainPageViewModel), New PropertyMetadata(My.Settings("Save2DB"), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+        If vmSelectedViewProperty Is Nothing Then
+            vmSelectedViewProperty = DependencyProperty.Register("vmSelectedView", GetType(Dbi.WPFControl.dbiCalendar.enumViewType), GetType(MainPageViewModel), New PropertyMetadata(CType(Nothing, Dbi.WPFControl.dbiCalendar.enumViewType), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' Defaults the view setting to "Month View", which matches the month-long start and end
+            ' defaults registered next.
+            vmViewSettingProperty = DependencyProperty.Register("vmViewSetting", GetType(String), GetType(MainPageViewModel), New PropertyMetadata("Month View", New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' Defaults the start to the first day of the current month.
+            vmCalendarStartProperty = DependencyProperty.Register("vmCalendarStart", GetType(DateTime), GetType(MainPageViewModel), New PropertyMetadata(New DateTime(Today.Year, Today.Month, 1), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' Reads vmCalendarStart, so it must follow the line above. Example: for a start on the 1st
+            ' of a month with 30 days, AddMonths(1) gives the 1st of the next month, AddDays(-1) gives
+            ' the 30th, and the end becomes the 30th of the start's month.
+            vmCalendarEndProperty = DependencyProperty.Register("vmCalendarEnd", GetType(DateTime), GetType(MainPageViewModel), New PropertyMetadata(New DateTime(vmCalendarStart.Year, vmCalendarStart.Month, vmCalendarStart.AddMonths(1).AddDays(-1).Date.Day), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' Builds today's date at midnight from its tick count; Today already has a local Kind, so
+            ' ToLocalTime leaves it unchanged.
+            vmCalendarDateProperty = DependencyProperty.Register("vmCalendarDate", GetType(DateTime), GetType(MainPageViewModel), New PropertyMetadata(New DateTime(Today.ToLocalTime.Ticks), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' Each collection default is one instance, created once with the registration and so
+            ' shared by every view model; the Load methods fill these instances with Clear and Add
+            ' rather than replacing them.
+            vmAppointmentsProperty = DependencyProperty.Register("vmAppointments", GetType(Dbi.WPFControl.dbiCalendar.dbiAppointmentItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiAppointmentItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            vmContactsProperty = DependencyProperty.Register("vmContacts", GetType(Dbi.WPFControl.dbiCalendar.dbiContactItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiContactItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            vmLocationsProperty = DependencyProperty.Register("vmLocations", GetType(Dbi.WPFControl.dbiCalendar.dbiLocationItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiLocationItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            vmCustomAreasProperty = DependencyProperty.Register("vmCustomAreas", GetType(Dbi.WPFControl.dbiCalendar.dbiCustomAreaCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiCustomAreaCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            vmTasksProperty = DependencyProperty.Register("vmTasks", GetType(Dbi.WPFControl.dbiCalendar.dbiTaskItemCollection), GetType(MainPageViewModel), New PropertyMetadata(New Dbi.WPFControl.dbiCalendar.dbiTaskItemCollection, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' One day column fits the month view that the view setting selects by default.
+            vmDayViewColumnsProperty = DependencyProperty.Register("vmDayViewColumns", GetType(Integer), GetType(MainPageViewModel), New PropertyMetadata(1, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' Collapsed by default, matching what updateCalendarView sets for Month View.
+            vmAllDayLabelVisibilityProperty = DependencyProperty.Register("vmAllDayLabelVisibility", GetType(Visibility), GetType(MainPageViewModel), New PropertyMetadata(Visibility.Collapsed, New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+            ' My.Settings("Save2DB") returns an Object; the settings file defines it as a Boolean
+            ' whose default is True.
+            vmSaved2DatabaseProperty = DependencyProperty.Register("vmSaved2Database", GetType(Boolean), GetType(MainPageViewModel), New PropertyMetadata(My.Settings("Save2DB"), New PropertyChangedCallback(AddressOf dbiCalendarPropertyChanged)))
+        End If
 
         '
         'Load up the appointments.
@@ -490,12 +492,13 @@ Public Class MainPageViewModel
         Dim curStartDate As Date = today
         For Each apt As Dbi.WPFControl.dbiCalendar.dbiAppointmentItem In mydbiCalendarWPF.Appointments
             If apt.Start.Date < curStartDate Then
-                curStartDate = apt.Start
+                curStartDate = apt.Start.Date
             End If
         Next
 
-        ' Recomputes the visible range for the current view setting after the load, reading the
-        ' control's dates as its starting point.
+        ' Recomputes the visible range for the current view setting after the load, anchored on
+        ' the earliest day found above.
+        vmCalendarDate = curStartDate
         updateCalendarView(vmViewSetting)
 
     End Sub
