@@ -204,7 +204,7 @@ Public Class zalvevikDateTimePicker
         Dim maximumTimeDate As Date = DateMinimum.Date.AddMinutes(DayTimeEndMinutes)
         Dim WorkDate As Date = minimumTimeDate
         Dim timeMinutes As Integer = DayTimeStartMinutes
-        Dim ItemIndexSelected As Integer = 0
+        Dim ItemIndexSelected As Integer = -1
         Dim lastItemIndex As Integer = 0
         Try
             ComboBoxTime.Items.Clear()
@@ -217,8 +217,8 @@ Public Class zalvevikDateTimePicker
                 item.Tag = timeMinutes
                 lastItemIndex = ComboBoxTime.Items.Add(item)
 
-                ' If no entry equals _SelectedTime, ItemIndexSelected stays 0 and the first entry
-                ' is chosen.
+                ' If no entry equals _SelectedTime, ItemIndexSelected stays -1 and no entry is
+                ' chosen, so an off-grid time such as 10:30 on an hourly list is kept.
                 If timeMinutes = _SelectedTime Then
                     ItemIndexSelected = lastItemIndex
                 End If
@@ -226,8 +226,8 @@ Public Class zalvevikDateTimePicker
                 timeMinutes += increment
                 WorkDate = DateMinimum.Date.AddMinutes(timeMinutes)
             Loop
-            ' Setting the index fires ComboBoxTime_SelectionChanged. Outside design mode, that
-            ' writes DateTimeValue back, which moves an off-grid time onto the first entry.
+            ' Setting an entry's index fires ComboBoxTime_SelectionChanged. Outside design mode,
+            ' that writes DateTimeValue back; -1 leaves the list empty and the value as it is.
             ComboBoxTime.SelectedIndex = ItemIndexSelected
         Catch ex As Exception
             Dim innerMessage As String = ""
