@@ -227,7 +227,7 @@ Public Class zalvevikDateTimePicker
                 WorkDate = DateMinimum.Date.AddMinutes(timeMinutes)
             Loop
             ' Setting an entry's index fires ComboBoxTime_SelectionChanged. Outside design mode,
-            ' that writes DateTimeValue back; -1 leaves the list empty and the value as it is.
+            ' that writes DateTimeValue back; -1 chooses no entry and leaves the value as it is.
             ComboBoxTime.SelectedIndex = ItemIndexSelected
         Catch ex As Exception
             Dim innerMessage As String = ""
