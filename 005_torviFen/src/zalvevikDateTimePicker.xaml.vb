@@ -44,7 +44,7 @@ Public Class zalvevikDateTimePicker
         ' Defaults to today at midnight. Every property shares one callback, which dispatches on
         ' e.Property.
         DateTimeValueProperty = DependencyProperty.Register("DateTimeValue", GetType(DateTime), _
-            GetType(zalvevikDateTimePicker), New PropertyMetadata(Date.Now.Date.AddMinutes(0), New PropertyChangedCallback(AddressOf ControlPropertyChanged)))
+            GetType(zalvevikDateTimePicker), New PropertyMetadata(Date.Now.Date, New PropertyChangedCallback(AddressOf ControlPropertyChanged)))
         DayTimeStartMinutesProperty = DependencyProperty.Register("DayTimeStartMinutes", GetType(Integer), _
             GetType(zalvevikDateTimePicker), New PropertyMetadata(0, New PropertyChangedCallback(AddressOf ControlPropertyChanged)))
         DayTimeEndMinutesProperty = DependencyProperty.Register("DayTimeEndMinutes", GetType(Integer), _
@@ -234,7 +234,7 @@ Public Class zalvevikDateTimePicker
             If ex.InnerException IsNot Nothing Then innerMessage = ex.InnerException.Message
             ' Errors while building the list are shown in a message box and not rethrown, so the
             ' list may be left partly filled.
-            MessageBox.Show("From buildTimePicker ... " + ex.Message + "" + vbNewLine + vbNewLine + innerMessage)
+            MessageBox.Show("From buildTimePicker ... " + ex.Message + vbNewLine + vbNewLine + innerMessage)
         End Try
     End Sub
 
