@@ -88,8 +88,8 @@ Partial Public Class MainWindow
         End If
     End Sub
     Private Sub dbiCalendarWPF1_NavigationButtonClick(ByVal sender As System.Object, ByVal e As Dbi.WPFControl.dbiCalendar.NavigationButtonClickEventArgs) Handles dbiCalendarWPF1.NavigationButtonClick
-        Dim finish As DateTime = CType(Me.dbiCalendarWPF1.DateEnd, DateTime)
-        Dim start As DateTime = CType(Me.dbiCalendarWPF1.DateStart, DateTime)
+        Dim finish As DateTime = Me.dbiCalendarWPF1.DateEnd
+        Dim start As DateTime = Me.dbiCalendarWPF1.DateStart
         Select Case Me.dbiCalendarWPF1.ViewType
             Case enumViewType.DayView
                 ' We don't use navigation buttons in Day view.
