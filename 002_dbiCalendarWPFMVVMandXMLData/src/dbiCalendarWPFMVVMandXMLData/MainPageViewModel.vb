@@ -36,7 +36,7 @@ Public Class MainPageViewModel
 
 #Region "Properties needed by Calendar control"
 
-    'Attache properties used in the MainPage.xaml to bind to PiCalendarWPF control
+    'Attache properties used in the MainPage.xaml to bind to dbiCalendarWPF control
 
 #Region "Viewmodel"
 
@@ -362,13 +362,13 @@ Public Class MainPageViewModel
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Public Sub NavigationButtonClick(ByVal sender As Object, ByVal e As Dbi.WPFControl.dbiCalendar.NavigationButtonClickEventArgs)
-        ' e.Button = 1 moves the range later, and any other value moves it earlier. In each
+        ' NextButton moves the range later, and any other value moves it earlier. In each
         ' branch, the side that moves first is the one that widens the range, so the start never
         ' passes the end between the two assignments. A setting not listed leaves the range as it
         ' was.
         Select Case vmViewSetting
             Case "Day"      'We are showing a one day in the day view 
-                If e.Button = 1 Then
+                If e.Button = Dbi.WPFControl.dbiCalendar.enumNavigationButton.NextButton Then
                     ' Day view: the end moves forward one day, and the start then snaps to it, so
                     ' both hold the same single day.
                     vmCalendarEnd = vmCalendarEnd.AddDays(1)
@@ -378,7 +378,7 @@ Public Class MainPageViewModel
                     vmCalendarEnd = vmCalendarStart
                 End If
             Case "Work Week"      'We arre showing a work week (M-F) in the day view
-                If e.Button = 1 Then
+                If e.Button = Dbi.WPFControl.dbiCalendar.enumNavigationButton.NextButton Then
                     ' Work Week, Week and Week View all shift both ends by exactly seven days, so
                     ' the weekday alignment that updateCalendarView set is kept.
                     vmCalendarEnd = vmCalendarEnd.AddDays(7)
@@ -388,7 +388,7 @@ Public Class MainPageViewModel
                     vmCalendarEnd = vmCalendarEnd.AddDays(-7)
                 End If
             Case "Week"       'We are showing a full week (7 days) in the day view
-                If e.Button = 1 Then
+                If e.Button = Dbi.WPFControl.dbiCalendar.enumNavigationButton.NextButton Then
                     vmCalendarEnd = vmCalendarEnd.AddDays(7)
                     vmCalendarStart = vmCalendarStart.AddDays(7)
                 Else
@@ -396,7 +396,7 @@ Public Class MainPageViewModel
                     vmCalendarEnd = vmCalendarEnd.AddDays(-7)
                 End If
             Case "Week View"   'We are showing start/end times for each day in the month view
-                If e.Button = 1 Then
+                If e.Button = Dbi.WPFControl.dbiCalendar.enumNavigationButton.NextButton Then
                     vmCalendarEnd = vmCalendarEnd.AddDays(7)
                     vmCalendarStart = vmCalendarStart.AddDays(7)
                 Else
@@ -404,7 +404,7 @@ Public Class MainPageViewModel
                     vmCalendarEnd = vmCalendarEnd.AddDays(-7)
                 End If
             Case "Month View"    'We are showing just the month in the month view
-                If e.Button = 1 Then
+                If e.Button = Dbi.WPFControl.dbiCalendar.enumNavigationButton.NextButton Then
                     ' Computed from the old start before that start moves. Example: a start on the
                     ' 1st of one month gives an end of the day before the 1st two months later,
                     ' which is the last day of the next month; the start then moves to the 1st of
@@ -473,7 +473,6 @@ Public Class MainPageViewModel
         'Load from the XML 'fake' database
         '
         Dim openEx As Exception = Nothing
-        Dim dbPath As String = ""
         ' LoadAllFromXMLDB reports failure by returning the exception rather than throwing it, and
         ' returns Nothing on success.
         openEx = myCalendarDB.LoadAllFromXMLDB()
@@ -715,7 +714,6 @@ Public Class MainPageViewModel
         ' the control's Loaded event to have run.
         Dim curStart As Date = mydbiCalendarWPF.DateStart
         Dim curEnd As Date = mydbiCalendarWPF.DateEnd
-        Dim curDate As Date = vmCalendarDate
         Select Case (viewSetting)
             Case "Day" 'Change to day view display mode
                 vmSelectedView = Dbi.WPFControl.dbiCalendar.enumViewType.Days
