@@ -138,7 +138,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub Button_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles calendarByDay.Click, calendarByWeek.Click, calendarByMonth.Click, viewByHospitals.Click, viewByDoctors.Click
         Dim aButton As Button = CType(sender, Button)
-        Dim oneDayEarlier As Date
+        Dim firstMonday As Date
 
         Select Case aButton.Name
             Case "viewByHospitals"
@@ -163,13 +163,13 @@ Partial Public Class MainWindow
                 ' The week view runs from Monday to Sunday (six days on), while the first load
                 ' shows Monday to Friday. A Sunday date maps to the following Monday; see
                 ' getFirstMonday.
-                oneDayEarlier = getFirstMonday(dbiCalendarWPF1.Date)
-                If oneDayEarlier > dbiCalendarWPF1.DateEnd Then
-                    dbiCalendarWPF1.DateEnd = oneDayEarlier.AddDays(6)
-                    dbiCalendarWPF1.DateStart = oneDayEarlier
+                firstMonday = getFirstMonday(dbiCalendarWPF1.Date)
+                If firstMonday > dbiCalendarWPF1.DateEnd Then
+                    dbiCalendarWPF1.DateEnd = firstMonday.AddDays(6)
+                    dbiCalendarWPF1.DateStart = firstMonday
                 Else
-                    dbiCalendarWPF1.DateStart = oneDayEarlier
-                    dbiCalendarWPF1.DateEnd = oneDayEarlier.AddDays(6)
+                    dbiCalendarWPF1.DateStart = firstMonday
+                    dbiCalendarWPF1.DateEnd = firstMonday.AddDays(6)
                 End If
                 checkCalendarColumns.Visibility = System.Windows.Visibility.Visible
             Case "calendarByMonth"
@@ -611,7 +611,6 @@ Partial Public Class MainWindow
     Public Sub LoadFromDB()
 
         Dim appointment As dbiAppointmentItem
-        Dim textData As String = ""
         'The sequence of importing matters. In order for the Appointments to show up, the two XML's imported
         'which dictate the Locations and the Contacts have be imported first.
         Dim saveLoadException As Exception = myCalendarDB.LoadAllFromXMLDB()
@@ -659,7 +658,7 @@ Partial Public Class MainWindow
         If Not saveWithErrorMessage Is Nothing Then
             System.Windows.MessageBox.Show(saveWithErrorMessage.Message)
         Else
-            'Set dbiSave2XML equal to "true" to indicate to the program that
+            'Set Save2DB equal to "true" to indicate to the program that
             'Appointments have been saved to the DB and should be taken from there on 
             'subsequent loading of the program.
             My.Settings.Item("Save2DB") = True
