@@ -169,7 +169,7 @@ Partial Public Class MainWindow
             Dim cNum As Integer = 1000 + CInt(BitConverter.ToUInt32(cBytes, 0) Mod 8999UI)
             Dim cNumString As String = cNum.ToString
             e.Appointment.Tag = cNumString
-            MessageBox.Show("Tee Time Confirmed.  " + vbCrLf + vbCrLf + "Please note your confirmation number ... " + cNumString.ToString + vbCrLf + vbCrLf + "THIS IS REQUIRED TO MOVE OR DELETE YOUR TEE TIME.", "Tee Time Confirmation", MessageBoxButton.OK)
+            MessageBox.Show("Tee Time Confirmed.  " + vbCrLf + vbCrLf + "Please note your confirmation number ... " + cNumString + vbCrLf + vbCrLf + "THIS IS REQUIRED TO MOVE OR DELETE YOUR TEE TIME.", "Tee Time Confirmation", MessageBoxButton.OK)
 
 
         End If
@@ -240,7 +240,7 @@ Partial Public Class MainWindow
         ' (0, 1 or 2). The last array entry is never read.
         While (i < lines.Count - 1)
 
-            If lines(i).ToString.Length > 0 Then
+            If lines(i).Length > 0 Then
                 'Check for New course found, skip over and start processing tee times   '
                 If lines(i) = "Course 2" Then
                     'Course 2, reset c   '
