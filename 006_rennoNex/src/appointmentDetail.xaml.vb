@@ -60,7 +60,7 @@ Public Class appointmentDetail
         Dim lIdx As Integer = -1
         If appointment4Detail.Locations.Count > 0 Then lIdx = allLocations.IndexOf(appointment4Detail.Locations(0))
         ' Indexes 0 to 3 check the matching button; any other index, including -1, leaves all four
-        ' unchecked. Checking a button raises RadioButton100_Checked, which replaces Locations
+        ' unchecked. Checking a button raises RadioButtonLocation_Checked, which replaces Locations
         ' with the same item and rebuilds Location as Address2 - Address.
         Select Case lIdx
             Case 0
@@ -76,7 +76,7 @@ Public Class appointmentDetail
         'Select Task
         lIdx = -1
         If appointment4Detail.Tasks.Count > 0 Then lIdx = allTasks.IndexOf(appointment4Detail.Tasks(0))
-        ' Same mapping as for locations; checking a button raises RadioButtonTask1_Checked.
+        ' Same mapping as for locations; checking a button raises RadioButtonTask_Checked.
         Select Case lIdx
             Case 0
                 Me.RadioButtonTask1.IsChecked = True
@@ -142,7 +142,7 @@ Public Class appointmentDetail
     ''' One handler serves all four location buttons. The Tag string is converted to an index into
     ''' allLocations, so Tag "2" picks the third item.
     ''' </summary>
-    Private Sub RadioButton100_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles RadioButton200.Checked, RadioButton300.Checked, RadioButton400.Checked, RadioButton100.Checked
+    Private Sub RadioButtonLocation_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles RadioButton200.Checked, RadioButton300.Checked, RadioButton400.Checked, RadioButton100.Checked
         Dim rb As RadioButton = CType(sender, RadioButton)
         Dim lItem As dbiCalendar.dbiLocationItem
         lItem = allLocations.Item(CInt(rb.Tag))
@@ -154,7 +154,7 @@ Public Class appointmentDetail
     ''' <summary>
     ''' Shared by the four task buttons. Tag selects the allTasks item, which becomes the only task.
     ''' </summary>
-    Private Sub RadioButtonTask1_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles RadioButtonTask2.Checked, RadioButtonTask3.Checked, RadioButtonTask4.Checked, RadioButtonTask1.Checked
+    Private Sub RadioButtonTask_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles RadioButtonTask2.Checked, RadioButtonTask3.Checked, RadioButtonTask4.Checked, RadioButtonTask1.Checked
         Dim rb As RadioButton = CType(sender, RadioButton)
         Dim tItem As dbiCalendar.dbiTaskItem
         tItem = allTasks.Item(CInt(rb.Tag))
@@ -162,7 +162,7 @@ Public Class appointmentDetail
         appointment4Detail.Tasks.Add(tItem)
     End Sub
 
-    Private Sub chkBoxImage1_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles chkBoxImage1.Checked, chkBoxImage2.Checked, chkBoxImage3.Checked
+    Private Sub chkBoxImage_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles chkBoxImage1.Checked, chkBoxImage2.Checked, chkBoxImage3.Checked
         Dim cb As CheckBox = CType(sender, CheckBox)
         ' Tells the three boxes apart by control name and stores that box's fixed value in the
         ' matching image property.
@@ -176,7 +176,7 @@ Public Class appointmentDetail
         End Select
     End Sub
 
-    Private Sub chkBoxImage1_Unchecked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles chkBoxImage1.Unchecked, chkBoxImage2.Unchecked, chkBoxImage3.Unchecked
+    Private Sub chkBoxImage_Unchecked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles chkBoxImage1.Unchecked, chkBoxImage2.Unchecked, chkBoxImage3.Unchecked
         Dim cb As CheckBox = CType(sender, CheckBox)
         ' Stores -1, the same no-image value that Loaded tests for.
         Select Case cb.Name
