@@ -128,7 +128,6 @@ Partial Public Class MainWindow
 	''' which.
 	''' </summary>
 	Private Sub dbiCalendarWPF1_AfterUserDrawnAppointment(sender As Object, e As AfterUserDrawnAppointmentEventArgs) Handles dbiCalendarWPF1.AfterUserDrawnAppointment
-		Dim colour As New Color()
 		If CheckBoxUDAppointments.IsChecked.GetValueOrDefault Then
 			Dim aptBackground As New Rectangle
 			aptBackground.Fill = New SolidColorBrush(Color.FromArgb(220, 138, 213, 255)) 'Light Blue
@@ -302,9 +301,9 @@ Partial Public Class MainWindow
 	''' </summary>
 	Private Sub dbiCalendarWPF1_AfterUserDrawnDate(sender As Object, e As AfterUserDrawnDateEventArgs) Handles dbiCalendarWPF1.AfterUserDrawnDate
 		Dim sMargin As Thickness
-		Dim suDImage As Image
-		Dim mustDoImage As Image
-		Dim lunchImage As Image
+		Dim meetingsImage As Image
+		Dim notesImage As Image
+		Dim remindersImage As Image
 		Dim UDStack As StackPanel
 
 		If CheckBoxUDDates.IsChecked.GetValueOrDefault Then
@@ -336,32 +335,32 @@ Partial Public Class MainWindow
 
 			' The Tag string is read back by the click handler, so changing a Tag changes the
 			' message text. Each draw creates new images and attaches the handler to them.
-			suDImage = New Image() 'Meetings
-			suDImage.Tag = "Meetings"
-			suDImage.Width = 16.0
-			suDImage.Height = 16.0
-			suDImage.Margin = sMargin
-			suDImage.Source = New BitmapImage(New Uri("/dbiCalendarWPFUserDrawn;component/Conference16B.png", UriKind.RelativeOrAbsolute))
-			AddHandler suDImage.MouseLeftButtonDown, AddressOf imgUDDates_MouseLeftButtonDown
-			UDStack.Children.Add(suDImage)
+			meetingsImage = New Image() 'Meetings
+			meetingsImage.Tag = "Meetings"
+			meetingsImage.Width = 16.0
+			meetingsImage.Height = 16.0
+			meetingsImage.Margin = sMargin
+			meetingsImage.Source = New BitmapImage(New Uri("/dbiCalendarWPFUserDrawn;component/Conference16B.png", UriKind.RelativeOrAbsolute))
+			AddHandler meetingsImage.MouseLeftButtonDown, AddressOf imgUDDates_MouseLeftButtonDown
+			UDStack.Children.Add(meetingsImage)
 
-			mustDoImage = New Image() ' Notes
-			mustDoImage.Tag = "Notes"
-			mustDoImage.Width = 16.0
-			mustDoImage.Height = 16.0
-			mustDoImage.Margin = sMargin
-			mustDoImage.Source = New BitmapImage(New Uri("/dbiCalendarWPFUserDrawn;component/doc_edit16B.png", UriKind.RelativeOrAbsolute))
-			AddHandler mustDoImage.MouseLeftButtonDown, AddressOf imgUDDates_MouseLeftButtonDown
-			UDStack.Children.Add(mustDoImage)
+			notesImage = New Image() ' Notes
+			notesImage.Tag = "Notes"
+			notesImage.Width = 16.0
+			notesImage.Height = 16.0
+			notesImage.Margin = sMargin
+			notesImage.Source = New BitmapImage(New Uri("/dbiCalendarWPFUserDrawn;component/doc_edit16B.png", UriKind.RelativeOrAbsolute))
+			AddHandler notesImage.MouseLeftButtonDown, AddressOf imgUDDates_MouseLeftButtonDown
+			UDStack.Children.Add(notesImage)
 
-			lunchImage = New Image() ' Reminders
-			lunchImage.Tag = "Reminders"
-			lunchImage.Width = 16.0
-			lunchImage.Height = 16.0
-			lunchImage.Margin = sMargin
-			lunchImage.Source = New BitmapImage(New Uri("/dbiCalendarWPFUserDrawn;component/AppointmentEdit.png", UriKind.RelativeOrAbsolute))
-			AddHandler lunchImage.MouseLeftButtonDown, AddressOf imgUDDates_MouseLeftButtonDown
-			UDStack.Children.Add(lunchImage)
+			remindersImage = New Image() ' Reminders
+			remindersImage.Tag = "Reminders"
+			remindersImage.Width = 16.0
+			remindersImage.Height = 16.0
+			remindersImage.Margin = sMargin
+			remindersImage.Source = New BitmapImage(New Uri("/dbiCalendarWPFUserDrawn;component/AppointmentEdit.png", UriKind.RelativeOrAbsolute))
+			AddHandler remindersImage.MouseLeftButtonDown, AddressOf imgUDDates_MouseLeftButtonDown
+			UDStack.Children.Add(remindersImage)
 
 			e.Canvas.Children.Add(UDStack)
 		End If ' If CheckBoxUDDates Then
@@ -430,13 +429,13 @@ Partial Public Class MainWindow
 	''' </summary>
 	Private Sub calendarBy_Click(sender As Object, e As RoutedEventArgs) Handles calendarByDay.Click, calendarByWeek.Click, calendarByMonth.Click
 		Dim clickedBtn As Button = CType(sender, Button)
-		Dim regionName As String = clickedBtn.Name
+		Dim buttonName As String = clickedBtn.Name
 		Dim firstMonday As Date, firstOfMonth As Date
 
 		' The header font is reset to 14 on every click. Only the Month branch lowers it again, at
 		' its end.
 		dbiCalendarWPF1.DateHeaderFontSize = 14.0
-		Select Case regionName
+		Select Case buttonName
 			Case "calendarByDay"
 				dbiCalendarWPF1.ViewType = enumViewType.Day
 				dbiCalendarWPF1.SetScrollToTime(Today.Date.AddHours(7.0))
@@ -525,8 +524,8 @@ Partial Public Class MainWindow
 	''' control redraw, so the Before/After handlers run again and read the new check state.
 	''' </summary>
 	Private Sub CheckBoxUD_Checked(sender As Object, e As System.Windows.RoutedEventArgs) Handles CheckBoxUDAppointments.Checked, CheckBoxUDDates.Checked, CheckBoxUDDVCells.Checked, CheckBoxUDDVHeaders.Checked, CheckBoxUDNavigation.Checked, CheckBoxUDWeekSummary.Checked
-		Dim disName As CheckBox = CType(sender, CheckBox)
-		If disName.Name = "CheckBoxUDAppointments" Then
+		Dim clickedCheckBox As CheckBox = CType(sender, CheckBox)
+		If clickedCheckBox.Name = "CheckBoxUDAppointments" Then
 			dbiCalendarWPF1.AppInfoDisplayTime = False
 		End If
 		dbiCalendarWPF1.Invalidate()
@@ -537,8 +536,8 @@ Partial Public Class MainWindow
 	''' to True before the redraw.
 	''' </summary>
 	Private Sub CheckBoxUD_Unchecked(sender As Object, e As System.Windows.RoutedEventArgs) Handles CheckBoxUDAppointments.Unchecked, CheckBoxUDDates.Unchecked, CheckBoxUDDVCells.Unchecked, CheckBoxUDDVHeaders.Unchecked, CheckBoxUDNavigation.Unchecked, CheckBoxUDWeekSummary.Unchecked
-		Dim disName As CheckBox = CType(sender, CheckBox)
-		If disName.Name = "CheckBoxUDAppointments" Then
+		Dim clickedCheckBox As CheckBox = CType(sender, CheckBox)
+		If clickedCheckBox.Name = "CheckBoxUDAppointments" Then
 			dbiCalendarWPF1.AppInfoDisplayTime = True
 		End If
 		dbiCalendarWPF1.Invalidate()
@@ -619,8 +618,7 @@ Partial Public Class MainWindow
 	''' TitleForeground must be a SolidColorBrush, or the CType throws.
 	''' </summary>
 	Private Sub LoadLocations
-		Dim bg As New SolidColorBrush()
-		bg = CType(dbiCalendarWPF1.TitleForeground, SolidColorBrush)
+		Dim bg As SolidColorBrush = CType(dbiCalendarWPF1.TitleForeground, SolidColorBrush)
 		Dim fg As New SolidColorBrush(Color.FromArgb(255, 255, 255, 255)) ' White
 		Dim l1 As New dbiLocationItem("Meeting Room 100")
 		dbiCalendarWPF1.Locations.Add(l1)
